@@ -9,7 +9,7 @@ Module cerun402
         Public absender As String
 		Public comport As String
         Public Power As Object
-        Public Pfad As Object
+        Public Pfad As String
         Public Sprache As Object
         Public app As Object
         Public exe As Object
@@ -271,7 +271,7 @@ Module cerun402
 
             Dim strings As Object
             strings = System.IO.Path.GetDirectoryName( _
-          System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+          System.Reflection.Assembly.GetExecutingAssembly().Location)
             ' The trailing backslash is guaranteed so that callers can append a file name
             ' directly.
             If Mid(strings, Len(strings)) <> "\" Then ' Verzeichnis getroffen '
