@@ -102,6 +102,7 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
                     throw new ObjectDisposedException("OutlookSession", "OutlookSession was already disposed");
                 }
                 else {
+                    this.disposed = true;
                     MAPIUtilities.DecrementStaticMailStoreRefCount();
                     Utilities.DecrementStaticPoomStoreRefCount();
                 }
