@@ -2,7 +2,7 @@
 # Builds every part and stand-in, then runs every test under Mono and closes with "N passed, N failed".
 set -o pipefail
 cd "$(dirname "$0")"
-dotnet build GPSTracker.slnx -nologo -v quiet || exit 1
+dotnet build GPSTracker.slnx -nologo -v quiet -clp:ErrorsOnly || exit 1
 runner="$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
 passed=0 failed=0

@@ -51,5 +51,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             Dispose(true);
             GC.SuppressFinalize(this);
         }
+
+        ~PimItem() {
+            Dispose(false);
+        }
     }
 }
