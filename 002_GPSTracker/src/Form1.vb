@@ -5,7 +5,7 @@ Imports Microsoft.WindowsCE.Forms
 Imports TapiLib
 Imports System.Runtime.InteropServices
 Imports Microsoft.WindowsMobile.Forms
-Imports Microsoft.WindowsMobile.PocketOutlook
+Imports InTheHand.WindowsMobile.PocketOutlook
 Imports OpenNETCF.Phone
 
 Public Class Form1
@@ -184,7 +184,7 @@ Public Class Form1
             InputPanel1.Enabled = False
             If cx Then
                 cx = False
-                f2 = New Form2
+                f2 = New Form3
             End If
             f2.Show()
         Else
@@ -712,9 +712,6 @@ Public Class Form1
             laenge = Replace(laenge, ",", ".")
             latx = breite
             lonx = laenge
-            If sx = False Then
-                sx = True
-                msgBeep(64)
                 If Sprache = 0 Then TextBox1.Text = "Ich bin hier: " & ret
                 If Sprache = 1 Then TextBox1.Text = "I am here: " & ret
                 TextBox1.Text += google(breite, laenge)
@@ -724,7 +721,6 @@ Public Class Form1
 
                     TextBox1.Text += absender
                 End If
-            End If
             If MenuItem10.Checked Then
                 If Sprache = 0 Then TextBox1.Text = "Ich bin hier: " & ret
                 If Sprache = 1 Then TextBox1.Text = "I am here: " & ret

@@ -35,8 +35,8 @@ Public Class Form3
     Sub loadkontakte()
         On Error Resume Next
         mouse(11)
-        Dim contacts As Microsoft.WindowsMobile.PocketOutlook.ContactCollection
-        Dim o As New Microsoft.WindowsMobile.PocketOutlook.OutlookSession
+        Dim contacts As InTheHand.WindowsMobile.PocketOutlook.ContactCollection
+        Dim o As New InTheHand.WindowsMobile.PocketOutlook.OutlookSession
         contacts.Sort("[FileAs]", False)
         contacts = o.Contacts.Items
         Dim i, f As Object
@@ -59,8 +59,8 @@ Public Class Form3
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         On Error Resume Next
         If cerun501.Power = False Then Exit Sub
-        Dim contacts As Microsoft.WindowsMobile.PocketOutlook.Contact
-        Dim o As New Microsoft.WindowsMobile.PocketOutlook.OutlookSession
+        Dim contacts As InTheHand.WindowsMobile.PocketOutlook.Contact
+        Dim o As New InTheHand.WindowsMobile.PocketOutlook.OutlookSession
         ' The combo entries were added in the order of o.Contacts.Items, so the combo index picks
         ' the same contact.
         contacts = o.Contacts.Items(ComboBox1.SelectedIndex)

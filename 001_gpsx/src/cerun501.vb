@@ -2,7 +2,7 @@ Imports System
 Imports System.Runtime
 Imports System.Runtime.InteropServices
 Imports System.IO
-Module cerun402
+Module cerun501
 
     #Region "CUT1"
         ' cut1  '
