@@ -302,10 +302,10 @@ Public Class Form1
         Dim x As OpenNETCF.Phone.Sms.Sms
         x = New OpenNETCF.Phone.Sms.Sms
         x.SendMessage(New OpenNETCF.Phone.Sms.SmsAddress(nummer), message)
-        mouse(0)
         ' Err.Number is only set because On Error Resume Next lets execution continue past a
-        ' failed send; mouse(0) above runs in either case.
+        ' failed send; it is read before mouse(0), whose own On Error statement clears it.
         If Err.Number Then MsgBox("Die SMS konnte nicht gesendet werden. Sie benötigen ein Pocket PC Phone Edition mit integriertem Handy.", MsgBoxStyle.Information, "Fehler...")
+        mouse(0)
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click

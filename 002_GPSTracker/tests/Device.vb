@@ -80,7 +80,10 @@ Public Module Device
         Loop
     End Sub
 
-    ' Answers the next message box with the button of that text.
+    ' The message boxes answered so far: caption, a colon and the text.
+    Public ReadOnly Boxes As New List(Of String)
+
+    ' Answers the next message box that has a button of that text.
     Public Sub Answer(ByVal button As String)
         Dim t As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
@@ -88,6 +91,8 @@ Public Module Device
                                    For Each c As Control In box.Controls
                                        If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = button Then
                                            t.Stop()
+                                           Dim text = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           Boxes.Add(box.Text & ": " & If(text Is Nothing, "", text.GetValue(box)))
                                            CType(c, Button).PerformClick()
                                            Return
                                        End If
