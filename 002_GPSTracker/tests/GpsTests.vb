@@ -108,6 +108,23 @@ Public Class GpsTests
     End Sub
 
     <Fact>
+    Public Sub TheGpsPortDialogChoosesTheSourceFromTheNextStartOn()
+        Install("de_DE.UTF-8", "port", Berlin)
+        Run(Sub(f)
+                f.MenuItem16.PerformClick()
+                Dim port = Application.OpenForms.OfType(Of Form4)().Single()
+                Assert.Equal(Path.Combine(Folder, "test.nmea"), port.ComboBox1.Text)
+                port.ComboBox1.Text = "AUTO"
+                port.MenuItem2.PerformClick()
+            End Sub)
+        Assert.Equal({"Max", "AUTO"}, File.ReadAllLines(Path.Combine(Folder, "absender.txt")))
+        Run(Sub(f)
+                WaitFor(Function() f.Label5.Text.Contains("Geschwindigkeit: "))
+                Assert.Equal("AUTO", f.Label6.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TheSendModeShowsTheProviderOnlyForSmsToMail()
         Install("C", "AUTO")
         Run(Sub(f)
