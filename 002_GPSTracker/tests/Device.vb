@@ -1,8 +1,5 @@
 ' Runs GPS Tracker as the device would, in its own folder (where the tests' copy of it lies), on a
 ' thread of its own with a message loop, and reads what the device's stand-ins print.
-Imports System.Runtime.InteropServices
-Imports System.Threading
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Module Device

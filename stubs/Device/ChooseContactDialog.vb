@@ -1,6 +1,5 @@
 ' Stand-in for Windows Mobile 5's contact chooser: lists the device's contacts (part 003's
 ' OutlookSession) that have the required property and hands back the chosen value.
-Imports System.Windows.Forms
 Imports InTheHand.WindowsMobile.PocketOutlook
 
 Namespace Microsoft.WindowsMobile.Forms

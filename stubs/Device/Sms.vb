@@ -1,8 +1,4 @@
 ' Stand-in for OpenNETCF's SMS: sends through the device's sms.dll, as the library does.
-Imports System.ComponentModel
-Imports System.Runtime.InteropServices
-Imports System.Text
-
 Namespace OpenNETCF.Phone.Sms
     Public Class SmsAddress
         Public Address As String

@@ -2,10 +2,6 @@
 ' Driver): a path (a serial device, a FIFO or a plain file of NMEA sentences) is read in the
 ' background; $GPGGA gives position, satellites used and altitude, $GPRMC time and date (UTC) and
 ' speed in knots, $GPGSV satellites in view. Decimal degrees, south and west negative.
-Imports System.Globalization
-Imports System.IO
-Imports System.Threading
-
 Friend Class NmeaReader
     Public Latitude As Double
     Public Longitude As Double
