@@ -2,12 +2,13 @@ using System;
 using InTheHand.WindowsMobile.PocketOutlook;
 
 // Lists the device's contacts, stores a task and reads it back, then sends two SMS and an e-mail
-// twice. Arguments: [task subject] [SMS number] [e-mail address].
+// twice. Arguments: [task subject] [SMS number] [e-mail address] [message text].
 class Example {
     static void Main(string[] args) {
         string subject = args.Length > 0 ? args[0] : "Call the garage";
         string number = args.Length > 1 ? args[1] : "+49 171 1234567";
         string address = args.Length > 2 ? args[2] : "anna.bauer@example.org";
+        string text = args.Length > 3 ? args[3] : "I am here.";
 
         using (OutlookSession session = new OutlookSession()) {
             ContactCollection contacts = session.Contacts.Items;
@@ -39,17 +40,17 @@ class Example {
                 Console.WriteLine("A contact's ItemId: " + e.Message);
             }
 
-            new SmsMessage(number, "I am here: " + subject).Send();
-            session.SmsAccount.Send(new SmsMessage(number, "Sent by the SMS account"));
+            new SmsMessage(number, text).Send();
+            session.SmsAccount.Send(new SmsMessage(number, text + " (by the SMS account)"));
 
             EmailMessage mail = new EmailMessage();
             mail.To.Add(new Recipient(address));
             mail.To.Add(new Recipient("\"Jonas Keller\" <jonas@example.com>"));
             mail.CC.Add(new Recipient("mary@example.net"));
             mail.Subject = subject;
-            mail.BodyText = "Sent by account.";
+            mail.BodyText = text + " (by account)";
             mail.Send(session.EmailAccounts[0]);
-            mail.BodyText = "Sent by account name.";
+            mail.BodyText = text + " (by account name)";
             mail.Send(session.EmailAccounts[0].Name);
             Console.WriteLine("Sent: {0}, {1}", mail.To, mail.CC);
         }
