@@ -17,8 +17,11 @@ Public Module Device
         "$GPRMC,101112.00,A,5230.900,N,01323.400,E,10.0,54.7,150926,,*1D"}
 
     ' Lays the folder out as installed, with gpsx and its library beside the tracker, and writes
-    ' the sender and port; the port AUTO is the driver in process, reading the NMEA file.
+    ' the sender and port; the port AUTO is the driver in process, reading the NMEA file. The
+    ' settings that live only in memory start as a new start of the program has them.
     Public Function Install(ByVal lang As String, ByVal port As String, ByVal ParamArray nmea As String()) As String
+        land = 0
+        smstomail = Nothing
         Dim built = Path.Combine(Folder, "..", "..", "..", "..", "out", "gpsx")
         Directory.CreateDirectory(Path.Combine(Folder, "gps10"))
         For Each name In New String() {"gpsx.exe", "opennetcf.dll", "gpsx.txt"}
