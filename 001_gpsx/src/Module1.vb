@@ -20,7 +20,7 @@ Module Module1
 
         Loop Until abb = True
 
-        gpsx.Stop()
+        If Not gpsx Is Nothing Then gpsx.Stop()
         msgBeep(32)
     End Sub
 
@@ -50,6 +50,8 @@ Module Module1
         sx = False
         If comport <> "" Then
             Try
+                ' A restart stops the running receiver first, so that the new one can open the port.
+                If Not gpsx Is Nothing Then gpsx.Stop()
                 gpsx = New OpenNETCF.IO.Serial.GPS.GPS()
                 gpsx.MaxBaudRate = BaudRates.CBR_19200
                 gpsx.MinBaudRate = BaudRates.CBR_2400
@@ -59,6 +61,8 @@ Module Module1
                 gpsx.AutoDiscovery = False
                 gpsx.Start()
             Catch ex
+                ' A receiver that did not start gives no position: only the flags and the port are written.
+                gpsx = Nothing
             End Try
 
         End If
@@ -82,9 +86,11 @@ Module Module1
         objStreamWriter.Flush()
         objStreamWriter.Close()
 
+        ' The beep waits for the first fix; without a receiver lat stays 0.
         If sx = False Then
-            sx = True
-            If gpsx.Pos.Latitude_Decimal <> 0 Then
+            Dim lat As Double = gpsx.Pos.Latitude_Decimal
+            If lat <> 0 Then
+                sx = True
                 Call msgBeep(64)
             End If
         End If

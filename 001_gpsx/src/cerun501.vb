@@ -419,8 +419,9 @@ Module cerun501
             Inherits Helpers
 
             Public Sub Play(ByVal strFileName As String)
-                ' SND_ASYNC is not set, so Play blocks until the sound has finished.
-                PlaySound(strFileName, IntPtr.Zero, PlaySoundFlags.SND_FILENAME)
+                ' SND_ASYNC is not set, so Play blocks until the sound has finished. The native call
+                ' reads the name up to its terminating null.
+                PlaySound(strFileName & vbNullChar, IntPtr.Zero, PlaySoundFlags.SND_FILENAME)
             End Sub
         End Class
 

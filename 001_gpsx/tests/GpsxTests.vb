@@ -37,6 +37,14 @@ Public Class GpsxTests
         Return gpsx.StandardError.ReadToEnd()
     End Function
 
+    ' How often the process holds the NMEA source open: one receiver opens it once.
+    Private Function Readers(ByVal gpsx As Process, ByVal nmea As String) As Integer
+        Dim ls As New ProcessStartInfo("ls", "-l /proc/" & gpsx.Id & "/fd")
+        ls.UseShellExecute = False
+        ls.RedirectStandardOutput = True
+        Return Process.Start(ls).StandardOutput.ReadToEnd().Split(ChrW(10)).Count(Function(l) l.EndsWith(nmea))
+    End Function
+
     <Fact>
     Public Sub WritesThePositionFromTheReceiverEverySecondAndStopsOnTheFlag()
         Dim nmea = Path.Combine(folder, "south-west.nmea")
@@ -53,7 +61,10 @@ Public Class GpsxTests
         Assert.Equal(22.5, CDbl(l(5)))
         Assert.Equal("11", l(6))
         Assert.Equal(New DateTime(2026, 9, 15, 10, 11, 12), CDate(l(7)))
+        Dim receivers = Readers(gpsx, nmea)
         Dim beeps = [Stop](gpsx)
+        ' The restart flag read at the start stopped each receiver started before it.
+        Assert.Equal(1, receivers)
         Assert.Contains("MessageBeep: 64", beeps)
         Assert.EndsWith("MessageBeep: 32", beeps.Trim())
     End Sub
