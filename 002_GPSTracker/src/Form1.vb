@@ -314,7 +314,8 @@ Public Class Form1
             MsgBox("Sie haben keinen Text eingegeben.", MsgBoxStyle.Information, "Texteingabe...")
             Exit Sub
         End If
-        If TextBox2.Text = "" Then
+        ' In POI66 HTTP mode the target box is hidden: the message itself is the address.
+        If TextBox2.Text = "" And Not MenuItem17.Checked Then
             MsgBox("Bitte Ziel eingeben/auswählen.", MsgBoxStyle.Information, "Ziel...")
             Exit Sub
         End If
@@ -491,6 +492,7 @@ Public Class Form1
     End Sub
 
     Private Sub MenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem12.Click
+        On Error Resume Next
         Dim d As DateTime
         Dim a
         If Sprache = 0 Then a = MsgBox("Wollen Sie Ihr Gerät auf die GPS-Zeit einstellen?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "GPS/Systemzeit...")

@@ -37,13 +37,14 @@ Public Class Form3
         mouse(11)
         Dim contacts As InTheHand.WindowsMobile.PocketOutlook.ContactCollection
         Dim o As New InTheHand.WindowsMobile.PocketOutlook.OutlookSession
-        contacts.Sort("[FileAs]", False)
         contacts = o.Contacts.Items
+        contacts.Sort("[FileAs]", False)
         Dim i, f As Object
         For i = 0 To contacts.Count - 1
             f = contacts(i).FileAs
             ComboBox1.Items.Add(f)
         Next
+        o.Dispose()
         mouse(0)
         cerun501.Power = True
         ' Power is True again by now, so setting the index runs SelectedIndexChanged and fills the
@@ -61,9 +62,11 @@ Public Class Form3
         If cerun501.Power = False Then Exit Sub
         Dim contacts As InTheHand.WindowsMobile.PocketOutlook.Contact
         Dim o As New InTheHand.WindowsMobile.PocketOutlook.OutlookSession
-        ' The combo entries were added in the order of o.Contacts.Items, so the combo index picks
-        ' the same contact.
-        contacts = o.Contacts.Items(ComboBox1.SelectedIndex)
+        ' The combo entries were added in the order of o.Contacts.Items sorted by FileAs, so the
+        ' combo index picks the same contact in the same order.
+        Dim items = o.Contacts.Items
+        items.Sort("[FileAs]", False)
+        contacts = items(ComboBox1.SelectedIndex)
         Dim p
         p = ComboBox1.SelectedIndex
         ListView1.Items.Clear()
@@ -80,6 +83,7 @@ Public Class Form3
         If contacts.MobileTelephoneNumber <> "" Then listadd(1, contacts.MobileTelephoneNumber)
         If contacts.PagerNumber <> "" Then listadd(1, contacts.PagerNumber)
         If contacts.RadioTelephoneNumber <> "" Then listadd(1, contacts.RadioTelephoneNumber)
+        o.Dispose()
     End Sub
 
     ''' <summary>
@@ -96,6 +100,8 @@ Public Class Form3
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
         On Error Resume Next
+        ' With no entry selected the form stays open and the target is kept.
+        If ListView1.SelectedIndices.Count = 0 Then Exit Sub
         Me.Hide()
         Dim a
         Dim eintrag

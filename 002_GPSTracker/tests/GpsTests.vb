@@ -92,6 +92,12 @@ Public Class GpsTests
                 Answer("Yes")
                 Assert.Contains("SetSystemTime: 2026-09-15 10:11:12.000 UTC", Printed(Sub() f.MenuItem12.PerformClick()))
             End Sub)
+        ' The helper has written no time yet: asking does not stop the program.
+        Install("en_US.UTF-8", "")
+        Run(Sub(f)
+                Answer("Yes")
+                Printed(Sub() f.MenuItem12.PerformClick())
+            End Sub)
     End Sub
 
     <Fact>

@@ -102,7 +102,12 @@ Public Class SendTests
                             f.MenuItem17.PerformClick()
                             WaitFor(Function() f.TextBox1.Text.StartsWith("http://www.poi66.com"))
                             Assert.Equal("http://www.poi66.com/maps/addwpt?imei=356938035643809&lat=52.515000&lon=13.390000", f.TextBox1.Text)
+                            ' The target box is hidden in this mode, so an empty one asks for nothing.
+                            f.TextBox2.Text = ""
+                            Boxes.Clear()
+                            Answer("OK")
                             f.MenuItem1.PerformClick()
+                            Assert.Empty(Boxes)
                             Assert.True(f.WebBrowser1.Visible)
                         End Sub)
         Next
