@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using InTheHand.WindowsMobile.PocketOutlook;
@@ -55,6 +56,8 @@ namespace InTheHand.Tests {
             using (OutlookSession session = new OutlookSession()) {
                 Assert.True(new ItemId(new byte[] { 1, 2 }) == new ItemId(new byte[] { 1, 2 }));
                 Assert.False(new ItemId(new byte[] { 1, 2 }) == new ItemId(new byte[] { 1, 3 }));
+                // Equal ids are equal keys too.
+                Assert.True(new HashSet<ItemId> { new ItemId(new byte[] { 1, 2 }) }.Contains(new ItemId(new byte[] { 1, 2 })));
             }
         }
 

@@ -91,7 +91,7 @@ namespace InTheHand.MAPI
             GCHandle pTable = GCHandle.Alloc(IntPtr.Zero, GCHandleType.Pinned);
             try
             {
-                Invoke(56, new object[] {0, pTable});
+                Invoke(56, new object[] {ulFlags, pTable});
                 lppTable = (IntPtr)pTable.Target;
             }
             finally
@@ -108,7 +108,7 @@ namespace InTheHand.MAPI
             GCHandle pTable = GCHandle.Alloc(IntPtr.Zero, GCHandleType.Pinned);
             try
             {
-                Invoke(60, new object[] {0, pTable});
+                Invoke(60, new object[] {ulFlags, pTable});
                 lppTable = (IMAPITable)InTheHand.Runtime.InteropServices.Marshal2.GetTypedObjectForIUnknown((IntPtr)pTable.Target, typeof(IMAPITable));
             }
             finally
@@ -160,7 +160,7 @@ namespace InTheHand.MAPI
 			GCHandle pMsgList = InTheHand.Runtime.InteropServices.GCHandleHelper.Alloc(lpMsgList);
 			try
 			{
-				Invoke(84, new object[]{pMsgList, 0, 0, 0});
+				Invoke(84, new object[]{pMsgList, 0, 0, ulFlags});
 			}
 			finally
 			{
@@ -201,7 +201,7 @@ namespace InTheHand.MAPI
 			GCHandle pEntryId = InTheHand.Runtime.InteropServices.GCHandleHelper.Alloc(lpEntryID);
 			try
 			{
-				Invoke(92, new object[]{cbEntryID, pEntryId, lpInterface, lpDestFolder.GetHashCode(), lpszNewFolderName, 0, 0, 0});
+				Invoke(92, new object[]{cbEntryID, pEntryId, lpInterface, lpDestFolder.GetHashCode(), lpszNewFolderName, 0, 0, ulFlags});
 			}
 			finally
             {
@@ -214,7 +214,7 @@ namespace InTheHand.MAPI
 			GCHandle pEntryId = InTheHand.Runtime.InteropServices.GCHandleHelper.Alloc(lpEntryID);
 			try
 			{
-				Invoke(96, new object[]{cbEntryID, pEntryId, 0, 0, 0});
+				Invoke(96, new object[]{cbEntryID, pEntryId, 0, 0, ulFlags});
 			}
 			finally
             {

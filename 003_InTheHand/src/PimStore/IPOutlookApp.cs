@@ -57,8 +57,8 @@ namespace InTheHand.PimStore {
                 object[] __args = new object[] { (int)olItem, ppPOutlookItem__handle };
                 base.Invoke(__methodIndex, __args);
                 IntPtr ppPOutlookItem__ptr = (IntPtr)ppPOutlookItem__handle.Target;
-                // Item types other than appointment, contact and task give null even though the
-                // native item was created.
+                // Item types other than appointment, contact and task give null; the native item
+                // that was created is released.
                 switch (olItem) {
                     case WindowsMobile.PocketOutlook.ItemType.Appointment:
                         ppPOutlookItem = (IAppointment)Marshal2.GetTypedObjectForIUnknown(ppPOutlookItem__ptr, typeof(IAppointment));
@@ -70,6 +70,7 @@ namespace InTheHand.PimStore {
                         ppPOutlookItem = (ITask)Marshal2.GetTypedObjectForIUnknown(ppPOutlookItem__ptr, typeof(ITask));
                         break;
                     default:
+                        Marshal2.Release(ppPOutlookItem__ptr);
                         ppPOutlookItem = null;
                         break;
                 }
@@ -149,6 +150,7 @@ namespace InTheHand.PimStore {
                     }
 
                     // Reached when the item is none of the three known types.
+                    Marshal2.Release(ippPOutlookItem);
                     ppPOutlookItem = null;
                 }
                 else

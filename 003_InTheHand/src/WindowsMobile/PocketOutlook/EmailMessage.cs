@@ -29,7 +29,7 @@ namespace InTheHand.WindowsMobile.PocketOutlook
 		string subject = "";
 
 		private const uint PropertyImportance = 0x00170003;
-		private const uint PropertySensitivity = 0x002E0003;
+		private const uint PropertySensitivity = 0x00360003;
 		private const uint PropertySubject = 0x0037001F;
 		private const uint PropertyMessageFlags = 0x0E070003;
 		private const uint PropertyMessageStatus = 0x0E170003;

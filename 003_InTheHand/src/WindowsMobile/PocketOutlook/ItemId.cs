@@ -61,7 +61,8 @@ namespace InTheHand.WindowsMobile.PocketOutlook
 				case IDType.PoomID:
 					return poomId;
 				case IDType.MapiID:
-					return mapiId.GetHashCode();
+					// Equal bytes give equal hashes, as they give equal ids.
+					return ToString().GetHashCode();
 				default:
 					// Should never happen
 					return 0;

@@ -65,7 +65,8 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             int lastQuote = addr.LastIndexOf("\"");
             if ((firstQuote != -1) && (lastQuote != -1)) {
                 // A name given to the constructor wins over the quoted name in the address.
-                if (String2.IsNullOrEmpty(name)) {
+                // A single quote opens no quoted name.
+                if (String2.IsNullOrEmpty(name) && (lastQuote > firstQuote)) {
                     name = addr.Substring(firstQuote + 1, lastQuote - (firstQuote + 1));
                 }
                 // Only the text after the last quote is searched for brackets, so brackets inside

@@ -96,9 +96,10 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
                 int result;
                 foreach (Recipient recipient in To) {
                     result = sms.SendMessage(recipient.Address, Body, this.requestDeliveryReport, out msgId);
-                    // The first failure throws and the rest of the recipients are skipped. The
-                    // handle is closed only if every send succeeds.
+                    // The first failure closes the handle and throws, and the rest of the
+                    // recipients are skipped.
                     if (result != 0) {
+                        sms.Close();
                         MAPIUtilities.ThrowCorrectSmsException(result);
                     }
                 }
