@@ -5,7 +5,7 @@ Public Class Form3
         InitializeComponent()
     End Sub
 
-    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The form is shown and painted before the contacts are loaded, so it is visible while
         ' loading runs.
         Me.Show()
@@ -60,29 +60,27 @@ Public Class Form3
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         On Error Resume Next
         If cerun501.Power = False Then Exit Sub
-        Dim contacts As InTheHand.WindowsMobile.PocketOutlook.Contact
+        Dim contact As InTheHand.WindowsMobile.PocketOutlook.Contact
         Dim o As New InTheHand.WindowsMobile.PocketOutlook.OutlookSession
         ' The combo entries were added in the order of o.Contacts.Items sorted by FileAs, so the
         ' combo index picks the same contact in the same order.
         Dim items = o.Contacts.Items
         items.Sort("[FileAs]", False)
-        contacts = items(ComboBox1.SelectedIndex)
-        Dim p
-        p = ComboBox1.SelectedIndex
+        contact = items(ComboBox1.SelectedIndex)
         ListView1.Items.Clear()
-        If contacts.Email1Address <> "" Then listadd(0, contacts.Email1Address)
-        If contacts.Email2Address <> "" Then listadd(0, contacts.Email2Address)
-        If contacts.Email3Address <> "" Then listadd(0, contacts.Email3Address)
-        If contacts.BusinessTelephoneNumber <> "" Then listadd(1, contacts.BusinessTelephoneNumber)
-        If contacts.BusinessFaxNumber <> "" Then listadd(2, contacts.BusinessFaxNumber)
-        If contacts.Business2TelephoneNumber <> "" Then listadd(1, contacts.Business2TelephoneNumber)
-        If contacts.CarTelephoneNumber <> "" Then listadd(1, contacts.CarTelephoneNumber)
-        If contacts.Home2TelephoneNumber <> "" Then listadd(1, contacts.Home2TelephoneNumber)
-        If contacts.HomeFaxNumber <> "" Then listadd(2, contacts.HomeFaxNumber)
-        If contacts.HomeTelephoneNumber <> "" Then listadd(1, contacts.HomeTelephoneNumber)
-        If contacts.MobileTelephoneNumber <> "" Then listadd(1, contacts.MobileTelephoneNumber)
-        If contacts.PagerNumber <> "" Then listadd(1, contacts.PagerNumber)
-        If contacts.RadioTelephoneNumber <> "" Then listadd(1, contacts.RadioTelephoneNumber)
+        If contact.Email1Address <> "" Then listadd(0, contact.Email1Address)
+        If contact.Email2Address <> "" Then listadd(0, contact.Email2Address)
+        If contact.Email3Address <> "" Then listadd(0, contact.Email3Address)
+        If contact.BusinessTelephoneNumber <> "" Then listadd(1, contact.BusinessTelephoneNumber)
+        If contact.BusinessFaxNumber <> "" Then listadd(2, contact.BusinessFaxNumber)
+        If contact.Business2TelephoneNumber <> "" Then listadd(1, contact.Business2TelephoneNumber)
+        If contact.CarTelephoneNumber <> "" Then listadd(1, contact.CarTelephoneNumber)
+        If contact.Home2TelephoneNumber <> "" Then listadd(1, contact.Home2TelephoneNumber)
+        If contact.HomeFaxNumber <> "" Then listadd(2, contact.HomeFaxNumber)
+        If contact.HomeTelephoneNumber <> "" Then listadd(1, contact.HomeTelephoneNumber)
+        If contact.MobileTelephoneNumber <> "" Then listadd(1, contact.MobileTelephoneNumber)
+        If contact.PagerNumber <> "" Then listadd(1, contact.PagerNumber)
+        If contact.RadioTelephoneNumber <> "" Then listadd(1, contact.RadioTelephoneNumber)
         o.Dispose()
     End Sub
 
@@ -124,11 +122,11 @@ Public Class Form3
 
     End Sub
 
-    Private Sub Form2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub Form3_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         display()
     End Sub
 
-    Private Sub Form2_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub Form3_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         cerun501.cx = True
     End Sub
 End Class
