@@ -503,13 +503,13 @@ Public Class Form1
         Else
             Pfad = apath()
             Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
-            Dim n2 = nr.ReadLine()
+            Dim n1 = nr.ReadLine()
             Dim btx = nr.ReadLine()
             Dim port = nr.ReadLine()
-            Dim sx = nr.ReadLine()
+            Dim breite = nr.ReadLine()
+            Dim laenge = nr.ReadLine()
             Dim hoehe = nr.ReadLine()
             Dim anz = nr.ReadLine()
-            Dim zeit = nr.ReadLine()
             d = CDate(nr.ReadLine())
             nr.Close()
         End If
