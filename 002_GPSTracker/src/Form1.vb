@@ -130,7 +130,7 @@ Public Class Form1
         On Error Resume Next
 
         Pfad = apath()
-        Dim newReader As StreamReader = New StreamReader(Pfad & "gps.ini", ENCODING.Default)
+        Dim newReader As StreamReader = New StreamReader(Pfad & "gps.ini", Encoding.Default)
         ' Lines must be read in the order speichern writes them. On Error Resume Next leaves the
         ' defaults if gps.ini is missing or a line is not a valid index.
         ComboBox1.SelectedIndex = newReader.ReadLine
@@ -502,7 +502,7 @@ Public Class Form1
             d = gps.GetPosition.Time
         Else
             Pfad = apath()
-            Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
+            Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", Encoding.Default)
             Dim n1 = nr.ReadLine()
             Dim btx = nr.ReadLine()
             Dim port = nr.ReadLine()
@@ -543,7 +543,7 @@ Public Class Form1
         Dim n2
 
         Pfad = apath()
-        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
+        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", Encoding.Default)
         n1 = nr.ReadLine()
         n2 = nr.ReadLine()
         Dim port = nr.ReadLine()
@@ -648,7 +648,7 @@ Public Class Form1
         Dim hoehe
 
         Pfad = apath()
-        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
+        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", Encoding.Default)
         Dim n1 = nr.ReadLine()
         Dim btx = nr.ReadLine()
         Dim port = nr.ReadLine()
@@ -677,7 +677,7 @@ Public Class Form1
         Dim hoehe
 
         Pfad = apath()
-        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
+        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", Encoding.Default)
         Dim n1 = nr.ReadLine()
         Dim btx = nr.ReadLine()
         Dim port = nr.ReadLine()
@@ -774,7 +774,7 @@ Public Class Form1
         Dim hoehe
 
         Pfad = apath()
-        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", ENCODING.Default)
+        Dim nr As StreamReader = New StreamReader(Pfad & "gps10\gpsx.txt", Encoding.Default)
         Dim n1 = nr.ReadLine()
         Dim btx = nr.ReadLine()
         Dim port = nr.ReadLine()
