@@ -4,8 +4,6 @@ Imports System.Runtime.InteropServices
 Imports System.IO
 Module cerun501
 
-    #Region "CUT1"
-        ' cut1  '
         Public absender As String
 		Public comport As String
         Public Power As Object
@@ -22,9 +20,6 @@ Module cerun501
         Public sx As Boolean
         Public cx As Boolean
 
-    #End Region
-    #Region "CUT2"
-    'cut2
          Public Function absenderlesen()
             On Error Resume Next
             Pfad = apath()
@@ -225,8 +220,6 @@ Module cerun501
                 strURL = "Web: www.softwareshop.example/en"
                 Nachricht = "© 2004 Softwareshop.example" & space & "Author: Max Mustermann" & space & "Berlin (Germany)" & space & "Version: " & ver & space & Info3 & space & strURL
             End If
-            Dim name As System.Reflection.AssemblyName = New System.Reflection.AssemblyName()
-            Dim computername = name.Name
             MsgBox(Nachricht, MB_ICONEXCLAMATION)
         End Sub
         Public Sub Programminfo2()
@@ -298,10 +291,7 @@ Module cerun501
             ' Pads a single character to two: "7" becomes "07". Empty or longer strings pass
             ' unchanged.
             If Len(x) = 1 Then x = "0" & x
-            Dim XX As Object
-            XX = x
-            lenX = XX
-            Exit Function
+            lenX = x
         End Function
         Public Sub BeendenXP()
             Pfad = apath()
@@ -359,7 +349,6 @@ Module cerun501
 
         End Function
 
-    #End Region
     #Region "Dateien kopieren"
         ' hiermit wird eine Datei erstellt '
         Declare Function CreateFile Lib "Coredll" Alias "CreateFileW" _
