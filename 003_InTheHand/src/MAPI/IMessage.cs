@@ -38,7 +38,7 @@ namespace InTheHand.MAPI
         /// </summary>
         public void CreateAttach(/*__in_opt LPCIID*/int lpInterface, uint ulFlags, out int lpulAttachmentNum, out IntPtr lppAttach)
 		{
-			GCHandle pulAttachmentNum = GCHandle.Alloc((int)0, GCHandleType.Pinned);
+			GCHandle pulAttachmentNum = GCHandle.Alloc(0, GCHandleType.Pinned);
 			GCHandle pAttach = GCHandle.Alloc(IntPtr.Zero, GCHandleType.Pinned);
 			try
 			{

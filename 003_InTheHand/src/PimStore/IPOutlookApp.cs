@@ -36,8 +36,7 @@ namespace InTheHand.PimStore {
             try
             {
                 int __methodIndex = 40;
-                // The folder type is narrowed to short before it is widened to int.
-                object[] __args = new object[] { (int)(short)olFolder, ppIFolder__handle };
+                object[] __args = new object[] { (int)olFolder, ppIFolder__handle };
                 base.Invoke(__methodIndex, __args);
                 IntPtr ppIFolder__ptr = (IntPtr)ppIFolder__handle.Target;
                 ppIFolder = (IFolder)Marshal2.GetTypedObjectForIUnknown(ppIFolder__ptr, typeof(IFolder));

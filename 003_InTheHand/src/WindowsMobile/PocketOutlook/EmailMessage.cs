@@ -130,8 +130,8 @@ namespace InTheHand.WindowsMobile.PocketOutlook
 			// Recipients and properties must be written before SubmitMessage, because the message
 			// is closed and its id removed right after it.
 			SyncRecipients();
-			MAPIUtilities.SetSingleProperty(message, PropertyMessageFlags, (int)40);
-			MAPIUtilities.SetSingleProperty(message, PropertyMessageStatus, (int)131072);
+			MAPIUtilities.SetSingleProperty(message, PropertyMessageFlags, 40);
+			MAPIUtilities.SetSingleProperty(message, PropertyMessageStatus, 131072);
 
 			// A null subject leaves the stored subject property untouched.
 			if (Subject != null)

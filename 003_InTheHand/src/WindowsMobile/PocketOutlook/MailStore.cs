@@ -115,7 +115,7 @@ namespace InTheHand.WindowsMobile.PocketOutlook
                 if (session.GetHashCode() != 0)
                 {
                     session.Logoff(0, 0, 0);
-                    Marshal2.ReleaseComObject((object)session);
+                    Marshal2.ReleaseComObject(session);
                 }
                 session = null;
             }
