@@ -168,13 +168,13 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             IntPtr rtn = InTheHand.MAPI.NativeMethods.AllocMoreMapi(16 * 4, parentBuffer);
             //array [0] values
             if (!String2.IsNullOrEmpty(name)) {
-                PropertyValue prop1 = new PropertyValue(0x3001001Fu, name);  // PR_DISPLAY_NAME
+                PropertyValue prop1 = new PropertyValue((uint)MessageProperty.DisplayName, name);
                 prop1.ToHGlobal(new IntPtr(rtn.ToInt32() + (count * 16)));
                 count++;
             }
-            PropertyValue prop2 = new PropertyValue(0x0C150003u, (int)type);  // PR_RECIPIENT_TYPE
+            PropertyValue prop2 = new PropertyValue((uint)MessageProperty.RecipientType, (int)type);
             PropertyValue prop3 = new PropertyValue(0x3002001Fu, addresstype);  // PR_ADDRTYPE
-            PropertyValue prop4 = new PropertyValue(0x3003001Fu, address);  // PR_EMAIL_ADDRESS
+            PropertyValue prop4 = new PropertyValue((uint)MessageProperty.EmailAddress, address);
 
             prop2.ToHGlobal(new IntPtr(rtn.ToInt32() + (count * 16)));
             count++;
