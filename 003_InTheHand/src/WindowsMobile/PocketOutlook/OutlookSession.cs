@@ -1,25 +1,20 @@
 using System;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
+    /// <summary>
     /// Provides a container or root class for controlling access to your device's PIM information.
-    /// 
-    /// 
-    /// The  class provides easy access to all Email, SMS, 
+    /// </summary>
+    /// <remarks>
+    /// The <see cref="OutlookSession"/> class provides easy access to all Email, SMS, 
     /// Appointment, Contact, and Task messages. Once you have an OutlookSession object,
     /// you can access the various folders and collections that are provided by MAPI and Pocket Outlook.
-    /// 
-    /// 
-    /// 
+    /// </remarks>
     public class OutlookSession : IDisposable {
         private bool disposed = false;   // Flag: Has Dispose already been called?
 
-        /// 
-        /// Initializes a new instance of the  class.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Initializes a new instance of the <see cref="OutlookSession"/> class.
+        /// </summary>
         public OutlookSession() {
             // Each session holds one reference on the shared MAPI store and one on the shared POOM
             // store. Dispose releases both.
@@ -27,12 +22,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             Utilities.IncrementStaticPoomStoreRefCount();
         }
 
-        /// 
-        /// Gets access to the  through the current .
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets access to the <see cref="EmailAccountCollection"/> through the current <see cref="OutlookSession"/>.
+        /// </summary>
         public EmailAccountCollection EmailAccounts {
             // These properties go through the shared static stores, so every session sees the same
             // objects.
@@ -41,58 +33,45 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Gets access to the  through the current .
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets access to the <see cref="SmsAccount"/> through the current <see cref="OutlookSession"/>.
+        /// </summary>
         public SmsAccount SmsAccount {
             get {
                 return MAPIUtilities.MessageStore.SmsAccount;
             }
         }
 
-        /// 
-        /// Gets access to the  through the current .
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets access to the <see cref="AppointmentFolder"/> through the current <see cref="OutlookSession"/>.
+        /// </summary>
         public AppointmentFolder Appointments {
             get {
                 return Utilities.PoomStore.Appointments;
             }
         }
 
-        /// 
-        /// Gets access to the  through the current .
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets access to the <see cref="ContactFolder"/> through the current <see cref="OutlookSession"/>.
+        /// </summary>
         public ContactFolder Contacts {
             get {
                 return Utilities.PoomStore.Contacts;
             }
         }
 
-        /// 
-        /// Gets access to the  through the current .
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets access to the <see cref="TaskFolder"/> through the current <see cref="OutlookSession"/>.
+        /// </summary>
         public TaskFolder Tasks {
             get {
                 return Utilities.PoomStore.Tasks;
             }
         }
 
-        /// 
+        /// <summary>
         /// Releases the unmanaged resources used by the OutlookSession and optionally releases the managed resources.
-        /// 
-        /// 
+        /// </summary>
         protected internal void Dispose(bool disposing) {
             // Only an explicit Dispose releases the counts; the finalizer passes false and does
             // nothing.
@@ -110,17 +89,17 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Releases all resources used by the OutlookSession.
-        /// 
+        /// </summary>
         public void Dispose() {
             Dispose(true);
             GC.SuppressFinalize(this);
         }
 
-        /// 
-        /// Finalizes an instance of the  class.
-        /// 
+        /// <summary>
+        /// Finalizes an instance of the <see cref="OutlookSession"/> class.
+        /// </summary>
         ~OutlookSession() {
             Dispose(false);
         }

@@ -1,45 +1,31 @@
 using System;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
-    /// Represents errors that occur while using the InTheHand.Win32.PocketOutlook library, and do not fit into
+    /// <summary>
+    /// Represents errors that occur while using the InTheHand.WindowsMobile.PocketOutlook library, and do not fit into
     /// the pre-defined exception categories.
-    /// 
-    /// 
-    /// The  class serves as a base class for other exceptions.
-    /// 
-    /// 
-    /// 
-    /// 
-    /// 
+    /// </summary>
+    /// <remarks>
+    /// The <see cref="PocketOutlookException"/> class serves as a base class for other exceptions.
+    /// </remarks>
     public class PocketOutlookException : ApplicationException {
-        /// 
+        /// <summary>
         /// Constructs a default PocketOutlookException exception.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public PocketOutlookException() {
         }
 
-        /// 
-        /// Constructs a default  exception, with a custom message.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Constructs a default <see cref="PocketOutlookException"/> exception, with a custom message.
+        /// </summary>
         public PocketOutlookException(string message)
             : base(message) {
         }
 
-        /// 
-        /// Constructs a default  exception,
+        /// <summary>
+        /// Constructs a default <see cref="PocketOutlookException"/> exception,
         /// with a custom message.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public PocketOutlookException(string message, Exception innerException)
             : base(message, innerException) {
         }

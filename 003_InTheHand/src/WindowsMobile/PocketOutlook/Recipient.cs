@@ -2,12 +2,9 @@ using System;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
 
-    /// 
+    /// <summary>
     /// A recipient in an email or SMS message.
-    /// 
-    /// 
-    /// 
-    /// 
+    /// </summary>
     public class Recipient {
         private PimStore.IRecipient pimRecipient;
         private string address;
@@ -19,25 +16,19 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             this.poom = true;
         }
 
-        /// 
+        /// <summary>
         /// Creates a new instance of the class with no name, only an address.
-        /// 
-        /// The email address of the recipient.
-        /// 
-        /// 
-        /// 
+        /// </summary>
+        /// <param name="address">The email address of the recipient.</param>
         public Recipient(string address)
             : this(null, address) {
         }
 
-        /// 
+        /// <summary>
         /// Creates a new instance of the class.
-        /// 
-        /// The name of the recipient.
-        /// The email address of the recipient.
-        /// 
-        /// 
-        /// 
+        /// </summary>
+        /// <param name="name">The name of the recipient.</param>
+        /// <param name="address">The email address of the recipient.</param>
         public Recipient(string name, string address) {
             if (name == null) {
                 this.name = "";
@@ -92,12 +83,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             return s.Replace(";", "");
         }
 
-        /// 
+        /// <summary>
         /// Gets the name of the recipient.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Name {
             // A POOM-backed recipient reads live from the COM object; the local name and address
             // fields stay unused.
@@ -113,12 +101,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Gets the email address of the recipient.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Address {
             get {
                 if (poom) {
@@ -132,13 +117,10 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Returns a  representation of this recipient
-        /// 
-        /// The name and/or email address of the recipient.
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Returns a <see cref="String"/> representation of this recipient
+        /// </summary>
+        /// <returns>The name and/or email address of the recipient.</returns>
         public override string ToString() {
             if (poom) {
                 return "\"" + Name + "\" <" + Address + ">";

@@ -3,16 +3,13 @@ using System.Text;
 using System.Collections;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
-    /// A collection of  objects.
-    /// 
-    /// 
-    /// The  class represents a collection of 
-    /// objects, which are used in a number of places in the InTheHand.Win32.PocketOutlook namespace.
-    /// 
-    /// 
-    /// 
-    /// 
+    /// <summary>
+    /// A collection of <see cref="Recipient"/> objects.
+    /// </summary>
+    /// <remarks>
+    /// The <see cref="RecipientCollection"/> class represents a collection of <see cref="Recipient"/>
+    /// objects, which are used in a number of places in the InTheHand.WindowsMobile.PocketOutlook namespace.
+    /// </remarks>
     public class RecipientCollection : IEnumerable, IDisposable {
         private bool mapi;
         internal ArrayList recipientList;
@@ -30,12 +27,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
 
         #region Properties
 
-        /// 
-        /// Gets the  at the specified position in the RecipientCollection.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets the <see cref="Recipient"/> at the specified position in the RecipientCollection.
+        /// </summary>
         public Recipient this[int index] {
             get {
                 // The check allows index == Count, which then fails inside ArrayList.
@@ -52,12 +46,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Returns the number of  objects in the RecipientCollection.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Returns the number of <see cref="Recipient"/> objects in the RecipientCollection.
+        /// </summary>
         public int Count {
             get {
                 if (mapi) {
@@ -82,14 +73,10 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Removes the Recipient from the RecipientCollection that is at the specified index of the collection.
-        /// 
-        /// 
-        /// Index of the Recipient to remove.
-        /// 
-        /// 
-        /// 
+        /// </summary>
+        /// <param name="index">Index of the Recipient to remove.</param>
         public void Remove(int index) {
             if (mapi) {
                 recipientList.RemoveAt(index);
@@ -104,9 +91,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             Dispose(false);
         }
 
-        /// 
+        /// <summary>
         /// Releases the unmanaged resources used by the RecipientCollection and optionally releases the managed resources.
-        /// 
+        /// </summary>
         public void Dispose() {
             Dispose(true);
             GC.SuppressFinalize(this);

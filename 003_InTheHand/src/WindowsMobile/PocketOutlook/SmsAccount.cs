@@ -3,15 +3,12 @@ using InTheHand.MAPI;
 using InTheHand.Runtime.InteropServices;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
-    /// 
+    /// <summary>
     /// Provides access to items in an SMS account.
-    /// 
-    /// The  class must be used to send and receive SMS messages.
-    /// 
-    /// 
-    /// 
-    /// 
+    /// </summary>
+    /// <remarks>
+    /// The <see cref="SmsAccount"/> class must be used to send and receive SMS messages.
+    /// </remarks>
     public class SmsAccount : Account {
         internal SmsAccount(IMAPIProp store)
             : base(store) {
@@ -37,14 +34,10 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Sends the specified SMS.
-        /// 
-        /// The SMS message to send.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
+        /// <param name="message">The SMS message to send.</param>
         public void Send(SmsMessage message) {
             message.Send();
         }

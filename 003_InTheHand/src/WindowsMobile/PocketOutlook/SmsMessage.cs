@@ -3,35 +3,28 @@ using InTheHand.MAPI;
 using InTheHand.Runtime.InteropServices;
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
+    /// <summary>
     /// Represents an SMS message.
-    /// 
-    /// 
-    /// 
-    /// 
-    /// 
-    /// 
+    /// </summary>
     public class SmsMessage : Message {
         internal SmsMessageFolder parentFolder;
         bool requestDeliveryReport;
         string subject;
         RecipientCollection toRecipients;
 
-        /// 
+        /// <summary>
         /// Initializes a new SmsMessage.
-        /// 
-        /// 
+        /// </summary>
         public SmsMessage() {
             subject = "";
             requestDeliveryReport = false;
         }
 
-        /// 
+        /// <summary>
         /// Initializes a new SmsMessage.
-        /// 
-        /// The phone number to send to.
-        /// The text of the message.
-        /// 
+        /// </summary>
+        /// <param name="recipientPhoneNumber">The phone number to send to.</param>
+        /// <param name="message">The text of the message.</param>
         public SmsMessage(string recipientPhoneNumber, string message) {
             // This constructor needs SMS to be present, because Drafts is read straight away,
             // unlike the parameterless one.
@@ -46,13 +39,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             this.Body = message;
         }
 
-        /// 
+        /// <summary>
         /// Gets the recipient's phone number.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public RecipientCollection To {
             get {
                 if (toRecipients == null) {
@@ -63,11 +52,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Gets or sets the text of the SMS message.
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Body {
             get {
                 // The text of the message is held in the subject field.
@@ -77,14 +64,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
                 subject = value;
             }
         }
-        /// 
+        /// <summary>
         /// Sends the message.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public void Send() {
             // Throws before any sending when the device has no SMS account.
             if (MAPIUtilities.MessageStore.SmsAccount == null) {

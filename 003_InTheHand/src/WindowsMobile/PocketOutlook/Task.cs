@@ -4,44 +4,32 @@ using InTheHand.Runtime.InteropServices;
 
 
 namespace InTheHand.WindowsMobile.PocketOutlook {
-    /// 
+    /// <summary>
     /// Represents a Task.
-    /// 
-    /// 
-    /// 
-    /// 
+    /// </summary>
     public sealed class Task : PimItem, IDisposable {
-        /// 
+        /// <summary>
         /// The instance of ITask returned by the Pocket PC COM API. This member
         /// can be overwritten to return a clone of the Task, thus being the "store"
         /// for this Task. Don't rely on it.
-        /// 
-        /// 
+        /// </summary>
+        /// <remarks>
         /// This is primarily used by the friendly name wrapper, since it needs to create new
         /// Tasks in the base API and then pass it to its private constructor by
         /// reference.
-        /// 
+        /// </remarks>
         internal PimStore.ITask task;
 
-        /// 
-        /// Constructs a new  in the 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Constructs a new <see cref="Task"/> in the <see cref="TaskFolder"/>.
+        /// </summary>
         internal Task(PimStore.ITask iTask) {
             this.task = iTask;
         }
 
-        /// 
-        /// Constructs a unsaved  in the .
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Constructs a unsaved <see cref="Task"/> in the <see cref="TaskFolder"/>.
+        /// </summary>
         public Task()
             : this(Utilities.PoomStore.Tasks) {
             // Created in the Tasks folder but not yet stored, so Update skips Save until it is
@@ -50,18 +38,13 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             this.addedRefCount = true;
         }
 
-        /// 
-        /// Constructs a new  representing an existing Task.
-        /// 
-        /// 
-        /// Represents a unique Id for a , comprising of an EntryId
-        /// and a Store Id.
-        /// The Task referred to by the  is not contained in a .
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Constructs a new <see cref="Task"/> representing an existing Task.
+        /// </summary>
+        /// <param name="itemId">
+        /// Represents a unique Id for a <see cref="Task"/>, comprising of an EntryId
+        /// and a Store Id.</param>
+        /// <exception cref="ArgumentException">The Task referred to by the <see cref="ItemId"/> is not contained in a <see cref="TaskFolder"/>.</exception>
         public Task(ItemId itemId) {
             this.addedRefCount = true;
             this.isAdded = true;
@@ -96,10 +79,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
+        /// <summary>
         /// Releases the unmanaged resources used by the Task and optionally releases the managed resources.
-        /// 
-        /// 
+        /// </summary>
         protected override void Dispose(bool disposing) {
             if (task != null) {
                 // Releases the COM reference before the base cleanup. Setting task to null keeps a
@@ -110,18 +92,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             base.Dispose(disposing);
         }
 
-        /// 
+        /// <summary>
         /// Gets or sets the subject of the task.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Subject {
             get {
                 string s;
@@ -137,26 +110,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="Subject"/> property has changed.
+        /// </summary>
         public event EventHandler SubjectChanged;
 
-        /// 
+        /// <summary>
         /// Gets or sets the text of the task.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Body {
             get {
                 string s;
@@ -171,26 +132,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="Body"/> property has changed.
+        /// </summary>
         public event EventHandler BodyChanged;
 
-        /// 
+        /// <summary>
         /// Gets or sets the categories of the task.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public string Categories {
             get {
                 string s;
@@ -205,26 +154,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="Categories"/> property has changed.
+        /// </summary>
         public event EventHandler CategoriesChanged;
 
-        /// 
-        /// Gets or sets a value indicating whether this  is complete.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets or sets a value indicating whether this <see cref="Task"/> is complete.
+        /// </summary>
         public bool Complete {
             get {
                 bool b;
@@ -239,26 +176,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="Complete"/> property has changed.
+        /// </summary>
         public event EventHandler CompleteChanged;
 
-        /// 
+        /// <summary>
         /// Gets or sets the start date of the task.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public DateTime StartDate {
             get {
                 DateTime t;
@@ -273,26 +198,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="StartDate"/> property has changed.
+        /// </summary>
         public event EventHandler StartDateChanged;
 
-        /// 
+        /// <summary>
         /// Gets or sets the due date of the task.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// </summary>
         public DateTime DueDate {
             get {
                 DateTime t;
@@ -307,26 +220,14 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             }
         }
 
-        /// 
-        /// Invoked when the  property has changed.
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Invoked when the <see cref="DueDate"/> property has changed.
+        /// </summary>
         public event EventHandler DueDateChanged;
 
-        /// 
-        /// Gets the date when this  was completed.
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Gets the date when this <see cref="Task"/> was completed.
+        /// </summary>
         public DateTime DateCompleted {
             get {
                 DateTime t;
@@ -341,18 +242,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             return i;
         }
 
-        /// 
-        /// Updates this 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// -or-
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Updates this <see cref="Task"/>.
+        /// </summary>
         public override void Update() {
             // Only stored tasks are saved natively; the base Update still runs in both cases.
             if (isAdded) {
@@ -361,14 +253,9 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             base.Update();
         }
 
-        /// 
-        /// Deletes this 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Deletes this <see cref="Task"/>.
+        /// </summary>
         public override void Delete() {
             task.Delete();
         }
@@ -377,14 +264,10 @@ namespace InTheHand.WindowsMobile.PocketOutlook {
             task.Display();
         }
 
-        /// 
-        /// Returns a  that represents the current Task.
-        /// 
-        /// 
-        /// A  that represents the current Task.
-        /// 
-        /// 
-        /// 
+        /// <summary>
+        /// Returns a <see cref="String"/> that represents the current Task.
+        /// </summary>
+        /// <returns>A <see cref="String"/> that represents the current Task.</returns>
         public override string ToString() {
             return this.Subject;
         }
